@@ -5,6 +5,7 @@ Imports System.Web.UI.HtmlControls
 Namespace ASP
     Partial Public Class caredesk_opconsult_aspx
         Inherits EMR_OPConsult
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' These shared fields hold state for every instance of the page in the application domain.
@@ -12,7 +13,7 @@ Namespace ASP
         ''' </summary>
         Private Shared initialized As Boolean
         Private Shared stringResource As Object
-        Private Shared fileDependencies As Object
+        Private Shared Shadows fileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/CareDesk/OPConsult.aspx"
