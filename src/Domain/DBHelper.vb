@@ -4,22 +4,25 @@ Imports Cylaza.Mediware.CAS.Core
 Namespace Cylaza.Mediware.CAS.Domain
     'Runs SQL on the database that the connection string OPConsult names; the values go in as @p0, @p1, ...
     Friend Class DBHelper
-        Private Shared Function CreateCommand(ByVal sSql As String, ByVal arrValues() As Object) As NpgsqlCommand
-            Dim cmd As New NpgsqlCommand(sSql, New NpgsqlConnection(ConfigurationManager.ConnectionStrings("OPConsult").ConnectionString))
+        Private Shared Function CreateCommand(ByVal con As NpgsqlConnection, ByVal sSql As String, ByVal arrValues() As Object) As NpgsqlCommand
+            Dim cmd As New NpgsqlCommand(sSql, con)
             For i As Integer = 0 To arrValues.Length - 1
                 cmd.Parameters.AddWithValue("p" & i, If(arrValues(i), DBNull.Value))
             Next
-            cmd.Connection.Open()
+            con.Open()
             Return cmd
+        End Function
+
+        Private Shared Function NewConnection() As NpgsqlConnection
+            Return New NpgsqlConnection(ConfigurationManager.ConnectionStrings("OPConsult").ConnectionString)
         End Function
 
         Public Shared Function GetDataTable(ByVal sSql As String, ByVal ParamArray arrValues() As Object) As DataTable
             Dim dtResult As New DataTable
-            Using cmd As NpgsqlCommand = CreateCommand(sSql, arrValues)
-                Using reader As NpgsqlDataReader = cmd.ExecuteReader
+            Using con As NpgsqlConnection = NewConnection()
+                Using reader As NpgsqlDataReader = CreateCommand(con, sSql, arrValues).ExecuteReader
                     dtResult.Load(reader)
                 End Using
-                cmd.Connection.Close()
             End Using
             Return dtResult
         End Function
@@ -28,9 +31,8 @@ Namespace Cylaza.Mediware.CAS.Domain
         Public Shared Function Execute(ByVal sSql As String, ByVal ParamArray arrValues() As Object) As Boolean
             Dim bRet As Boolean
             Try
-                Using cmd As NpgsqlCommand = CreateCommand(sSql, arrValues)
-                    bRet = cmd.ExecuteNonQuery > 0
-                    cmd.Connection.Close()
+                Using con As NpgsqlConnection = NewConnection()
+                    bRet = CreateCommand(con, sSql, arrValues).ExecuteNonQuery > 0
                 End Using
             Catch ex As Exception
                 Dim oGenFun As New GenFunction
