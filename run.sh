@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
-# bash run.sh test  : installs what the tests need, starts PostgreSQL with the schema, builds, runs the tests
-# bash run.sh start : the same services, then the site; prints the page's URL
+# bash run.sh start : installs what the site needs, starts PostgreSQL with the schema, builds,
+#                     starts fastcgi-mono-server4 behind nginx on 127.0.0.1:8080 and prints the page's URL
+# bash run.sh test  : the same, then runs the tests
 set -euo pipefail
 cd "$(dirname "$0")"
 ROOT=$PWD
@@ -9,7 +10,7 @@ PGBIN=/usr/lib/postgresql/15/bin
 
 install_packages() {
     local missing=""
-    for p in mono-complete postgresql; do
+    for p in mono-complete postgresql nginx-light mono-fastcgi-server4; do
         dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"
     done
     if [ -n "$missing" ]; then
@@ -38,13 +39,57 @@ start_database() {
         -f src/App_Data/schema.sql
 }
 
+start_site() {
+    (cd src && npm ci --no-audit --no-fund --loglevel=error)
+    dotnet build src/App.vbproj
+    mkdir -p "$STATE/nginx"
+    for pidfile in "$STATE/fastcgi.pid" "$STATE/nginx/nginx.pid"; do
+        if [ -f "$pidfile" ]; then kill "$(cat "$pidfile")" 2>/dev/null || true; rm -f "$pidfile"; fi
+    done
+    sleep 1
+    setsid fastcgi-mono-server4 /applications=/:"$ROOT/src" /socket=tcp:127.0.0.1:9000 \
+        >"$STATE/fastcgi.log" 2>&1 < /dev/null &
+    echo $! > "$STATE/fastcgi.pid"
+    cat > "$STATE/nginx/nginx.conf" <<CONF
+user root;
+worker_processes 1;
+pid $STATE/nginx/nginx.pid;
+error_log $STATE/nginx/error.log;
+events {}
+http {
+    access_log off;
+    client_body_temp_path $STATE/nginx/body;
+    fastcgi_temp_path $STATE/nginx/fastcgi;
+    proxy_temp_path $STATE/nginx/proxy;
+    uwsgi_temp_path $STATE/nginx/uwsgi;
+    scgi_temp_path $STATE/nginx/scgi;
+    server {
+        listen 127.0.0.1:8080;
+        root $ROOT/src;
+        location / {
+            include /etc/nginx/fastcgi_params;
+            fastcgi_param PATH_INFO "";
+            fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
+            fastcgi_pass 127.0.0.1:9000;
+        }
+    }
+}
+CONF
+    nginx -c "$STATE/nginx/nginx.conf"
+    for i in $(seq 60); do
+        curl -sf -o /dev/null http://127.0.0.1:8080/Login.aspx && break
+        sleep 1
+    done
+}
+
 install_packages
 start_database
+start_site
 case "${1:-test}" in
     test)
         dotnet test tests/App.Tests.vbproj
         ;;
     start)
-        dotnet build src/App.vbproj
+        echo "The page: http://127.0.0.1:8080/CareDesk/OPConsult.aspx?pt_no=...&VisitNo=...&DoCode=...&VisitDate=dd/MM/yyyy&VisitStatus=..."
         ;;
 esac
