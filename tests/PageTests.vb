@@ -9,6 +9,14 @@ Public Class PageTests
         Return objSite
     End Function
 
+    'A signed-in doctor's page open on a new visit in status sStatus
+    Private Shared Function OpenedVisit(ByRef arrKeys() As String, Optional ByVal sStatus As String = "P") As SiteClient
+        arrKeys = AddVisit(Date.Today.AddYears(-50), sStatus)
+        Dim objSite As SiteClient = SignedIn(arrKeys)
+        objSite.Open(arrKeys, sStatus)
+        Return objSite
+    End Function
+
     <Fact>
     Public Sub Job1_AVisitorWithNoSessionSignsInAndComesBack()
         Dim arrKeys() As String = AddVisit(Date.Today.AddYears(-40), "P")
@@ -62,6 +70,7 @@ Public Class PageTests
         Assert.DoesNotContain("id=""btnPreConsult""", objSite.Html)
         Assert.DoesNotContain("id=""DivAlergy""", objSite.Html)
         Assert.Contains("id=""trfreevisit""", objSite.Html)
+        Assert.Contains("id=""DivRemarks"" style=""width: 100%;display:none;""", objSite.Html)
     End Sub
 
     <Fact>
@@ -73,5 +82,107 @@ Public Class PageTests
         Assert.Contains("Method : LoadPatientInfo , Exception: There is no row at position 0. Exception Path : /" & objSite.PageUrl, IO.File.ReadAllText(sLog))
         Assert.Contains("There is no menu available for you", objSite.Html)
         Assert.Contains("</html>", objSite.Html)
+    End Sub
+    <Fact>
+    Public Sub Job3_TheEditedRemarksAreSavedAndShownAgain()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        Assert.Contains("id=""btnSaveRemarks"" type=""button"" value=""Save"" class=""NewButton"" style=""display: none;", objSite.Html)
+        objSite.PostBack("btnSaveRemarks", "txtRemarks", "needs wheelchair ")
+        Assert.Equal("needs wheelchair", Query("SELECT ptalertremarks FROM patient WHERE pt_no = @p0", arrKeys(0)))
+        objSite.Open(arrKeys)
+        Assert.Equal("Needs Wheelchair", objSite.Shows("txtRemarks"))
+    End Sub
+
+    <Fact>
+    Public Sub Job4_TheRefreshButtonsRedrawAllergiesAndThePatientPanel()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        Assert.DoesNotContain("id=""DivAlergy""", objSite.Html)
+        Query("INSERT INTO allergy (pt_no, category, algytype, otherallergy) VALUES (@p0, 'X', 'DUST', 'MITES')", arrKeys(0))
+        Query("UPDATE patient SET ptc_ptname = 'JOHN SMYTH' WHERE pt_no = @p0", arrKeys(0))
+        objSite.PostBack("btnRefreshAllergy")
+        Assert.Contains("Allergies ( 1 Nos. )", objSite.Html)
+        Assert.Contains("Dust (Mites)", objSite.Html)
+        Assert.Equal("John Smyth", objSite.Shows("lblPatientName"))
+        Query("UPDATE patient SET ptc_ptname = 'JOHN SMITHE' WHERE pt_no = @p0", arrKeys(0))
+        objSite.PostBack("btnRefreshPatientInfo")
+        Assert.Equal("John Smithe", objSite.Shows("lblPatientName"))
+    End Sub
+
+    <Fact>
+    Public Sub Job5_PreConsultNeedsVitalsOrAssessment()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        objSite.PostBack("btnPreConsult")
+        Assert.Contains("ShowError('Warning','Visit status cannot change before entry made to assessment or vitals ');", objSite.Html)
+        Assert.Equal("P", Query("SELECT vsc_status FROM visit WHERE visitno = @p0", arrKeys(1)))
+        Query("INSERT INTO nursenote (pt_no, visitno, notetype, notetext) VALUES (@p0, @p1, 'A', 'stable')", arrKeys(0), arrKeys(1))
+        objSite.PostBack("btnPreConsult")
+        Assert.Equal("V", Query("SELECT vsc_status FROM visit WHERE visitno = @p0", arrKeys(1)))
+        Assert.Contains("style=""padding: 6px;"" disabled=""disabled""", objSite.Html)
+        Assert.DoesNotContain("ShowError('Warning'", objSite.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Job5_AVisitInStatusBIsPreConsultedWithoutVitals()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys, "B")
+        objSite.PostBack("btnPreConsult")
+        Assert.Equal("V", Query("SELECT vsc_status FROM visit WHERE visitno = @p0", arrKeys(1)))
+    End Sub
+
+    <Fact>
+    Public Sub Job6_TheMedicalRecordOpensWithTheVisitsValues()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        Dim objResponse As HttpResponseMessage = objSite.PostBack("BtnPatRecord")
+        Assert.Equal(HttpStatusCode.Found, objResponse.StatusCode)
+        Assert.Equal("/pr/patientrecord.aspx?pt_no=" & arrKeys(0) & "&VisitNo=" & arrKeys(1) & "&DoCode=" & arrKeys(2) & "&VisitDate=" & Date.Today.ToString("dd/MM/yyyy") & "&Page=EMRSEARCHCD",
+            objResponse.Headers.Location.OriginalString)
+    End Sub
+
+    <Fact>
+    Public Sub Job7_TheDonorMarkToggles()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        objSite.PostBack("btnDonor")
+        Assert.Equal("Y", Query("SELECT isdonor FROM visit WHERE visitno = @p0", arrKeys(1)))
+        Assert.Contains("value=""Unmark Donor"" title=""Unmark Donor""", objSite.Html)
+        Assert.Contains("id=""lblDonor""", objSite.Html)
+        objSite.PostBack("btnDonor")
+        Assert.Equal("N", Query("SELECT isdonor FROM visit WHERE visitno = @p0", arrKeys(1)))
+        Assert.DoesNotContain("id=""lblDonor""", objSite.Html)
+    End Sub
+
+    <Fact>
+    Public Sub Job8_ResultReadyAndFollowUpAreSavedByThePageMethod()
+        Dim arrKeys() As String = Nothing
+        Dim objSite As SiteClient = OpenedVisit(arrKeys)
+        Assert.Contains("paramData.Visitno = '" & arrKeys(1) & "';" & vbCrLf & "            paramData.Docode = '" & arrKeys(2) & "';", objSite.Html)
+        objSite.Send("CareDesk/OPConsult.aspx/SaveRsltReady", New StringContent("{""paramData"":{""Result"":""Y"",""FreeVisit"":""Y"",""Visitno"":""" & arrKeys(1) & """,""Docode"":""" & arrKeys(2) & """}}", Text.Encoding.UTF8, "application/json"))
+        Assert.Equal("{""d"":""Status updated successfully""}", objSite.Html)
+        Assert.Equal("YY", Query("SELECT rsltready || freevisit FROM visit WHERE visitno = @p0", arrKeys(1)))
+        objSite.Open(arrKeys)
+        Assert.Contains("id=""ChkfreeVisit"" type=""checkbox"" style=""vertical-align:-3px;"" checked=""checked""", objSite.Html)
+        objSite.Send("CareDesk/OPConsult.aspx/SaveRsltReady", New StringContent("{""paramData"":{""Result"":""N"",""FreeVisit"":""N"",""Visitno"":"""",""Docode"":""" & arrKeys(2) & """}}", Text.Encoding.UTF8, "application/json"))
+        Assert.Equal("{""d"":null}", objSite.Html)
+        Assert.Equal("YY", Query("SELECT rsltready || freevisit FROM visit WHERE visitno = @p0", arrKeys(1)))
+    End Sub
+
+    <Fact>
+    Public Sub Job9_AMenuItemOpensItsPage()
+        Dim arrKeys() As String = AddVisit(Date.Today.AddYears(-50), "P")
+        Dim sUser As String = NewKey("U")
+        Dim iMenu As Integer = NewId()
+        Query("INSERT INTO menugroup VALUES (@p0, 'Records')", iMenu)
+        Query("INSERT INTO menu VALUES (@p0, @p0, 'Sign in', '../Login.aspx', 'CR')", iMenu)
+        Query("INSERT INTO usermenu VALUES ('H1', @p1, @p0)", iMenu, sUser)
+        Dim objSite As SiteClient = SignedIn(arrKeys, sUser)
+        objSite.Open(arrKeys)
+        Dim sUrl As String = WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Match(objSite.Html, "id='" & iMenu & "' data-url='([^']*)'").Groups(1).Value)
+        Dim objResponse As HttpResponseMessage = objSite.Send(New Uri(New Uri(New Uri(SiteClient.SiteUrl), objSite.PageUrl), sUrl).AbsoluteUri)
+        Assert.Equal(HttpStatusCode.OK, objResponse.StatusCode)
+        Assert.StartsWith("/Login.aspx?Pt_No=" & arrKeys(0) & "&VisitNo=" & arrKeys(1) & "&DoCode=" & arrKeys(2), objResponse.RequestMessage.RequestUri.PathAndQuery)
     End Sub
 End Class

@@ -362,7 +362,7 @@ Namespace ASP
             DivRemarks = control
             control.TemplateControl = Me
             control.ID = "DivRemarks"
-            CType(control, IAttributeAccessor).SetAttribute("style", "width: 100%")
+            CType(control, IAttributeAccessor).SetAttribute("style", "width: 100%;")
             Dim parser As IParserAccessor = control
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        <img src=""../img/DocComments.png"" style=""position: fixed; margin-top: 15px; margin-left: 3px;"" />" & vbCrLf & "                        "))
             Dim remarks As HtmlTextArea = BuildControltxtRemarks()
