@@ -10,9 +10,10 @@ PGBIN=/usr/lib/postgresql/15/bin
 
 install_packages() {
     local missing=""
-    for p in mono-complete postgresql nginx-light mono-fastcgi-server4; do
+    for p in mono-complete postgresql nginx-light mono-fastcgi-server4 curl; do
         dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"
     done
+    command -v npm >/dev/null || missing="$missing npm"
     if [ -n "$missing" ]; then
         apt-get update -q
         DEBIAN_FRONTEND=noninteractive apt-get install -y -q $missing
