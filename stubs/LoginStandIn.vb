@@ -4,6 +4,8 @@
 Public Class LoginStandIn
     Implements IHttpHandler, System.Web.SessionState.IRequiresSessionState
 
+    Private Shared ReadOnly arrSessionKeys() As String = {"HoCode", "UserCode", "UserName", "DoCode"}
+
     Public ReadOnly Property IsReusable As Boolean Implements IHttpHandler.IsReusable
         Get
             Return True
@@ -13,7 +15,7 @@ Public Class LoginStandIn
     Public Sub ProcessRequest(ByVal context As HttpContext) Implements IHttpHandler.ProcessRequest
         Dim sReturnUrl As String = context.Request("ReturnUrl")
         If context.Request.HttpMethod = "POST" Then
-            For Each sKey As String In {"HoCode", "UserCode", "UserName", "DoCode"}
+            For Each sKey As String In arrSessionKeys
                 context.Session(sKey) = context.Request.Form(sKey)
             Next
             context.Response.Redirect(IIf(String.IsNullOrEmpty(sReturnUrl), "~/", sReturnUrl))
@@ -23,7 +25,7 @@ Public Class LoginStandIn
         context.Response.Write("<!DOCTYPE html><html><head><title>Sign in (stand-in)</title></head><body>" &
             "<h3>Sign in (stand-in, no password)</h3><form method=""post"">" &
             "<input type=""hidden"" name=""ReturnUrl"" value=""" & HttpUtility.HtmlAttributeEncode(sReturnUrl) & """ />")
-        For Each sKey As String In {"HoCode", "UserCode", "UserName", "DoCode"}
+        For Each sKey As String In arrSessionKeys
             context.Response.Write("<p><label>" & sKey & " <input name=""" & sKey & """ /></label></p>")
         Next
         context.Response.Write("<input type=""submit"" value=""Sign in"" /></form></body></html>")
