@@ -25,7 +25,7 @@ Public Class PageTests
         Assert.Equal(HttpStatusCode.Found, objResponse.StatusCode)
         Dim sLogin As String = objResponse.Headers.Location.OriginalString
         Assert.Equal(("/Login.aspx?ReturnUrl=" & WebUtility.UrlEncode("/" & objSite.PageUrl)).ToLower, sLogin.ToLower)
-        objResponse = objSite.Send(sLogin, New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", "H1"}, {"UserCode", "U1"}, {"UserName", "Tester"}, {"DoCode", arrKeys(2)}}))
+        objResponse = objSite.SignIn("H1", "U1", arrKeys(2), sLogin)
         Assert.Equal("/" & objSite.PageUrl, objResponse.Headers.Location.OriginalString)
         Assert.Equal(HttpStatusCode.OK, objSite.Send(objResponse.Headers.Location.OriginalString).StatusCode)
         Assert.Equal(arrKeys(0), objSite.Shows("lblid"))

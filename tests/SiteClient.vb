@@ -15,8 +15,8 @@ Public Class SiteClient
         Return objResponse
     End Function
 
-    Public Function SignIn(ByVal sHoCode As String, ByVal sUserCode As String, ByVal sDoCode As String) As HttpResponseMessage
-        Return Send("Login.aspx", New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", sHoCode}, {"UserCode", sUserCode}, {"UserName", "Tester"}, {"DoCode", sDoCode}}))
+    Public Function SignIn(ByVal sHoCode As String, ByVal sUserCode As String, ByVal sDoCode As String, Optional ByVal sLoginUrl As String = "Login.aspx") As HttpResponseMessage
+        Return Send(sLoginUrl, New FormUrlEncodedContent(New Dictionary(Of String, String) From {{"HoCode", sHoCode}, {"UserCode", sUserCode}, {"UserName", "Tester"}, {"DoCode", sDoCode}}))
     End Function
 
     'Opens the page for arrKeys (pt_no, visitno, docode) as the menu of the larger program links it
