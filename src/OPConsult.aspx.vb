@@ -103,6 +103,7 @@ Partial Class EMR_OPConsult
                 End If
                 LblDocName.InnerText = sDoctorName
 
+                sTmp = oGenFun.GetDateString(DtPatients.Rows(0)("PTD_DOB"), "dd/MM/yyyy")
                 lblPatientDob.InnerText = sTmp
                 lblVisitDate.InnerText = Request("VisitDate")
                 If Request("VisitDate") <> oGenFun.GetDateString(DateTime.Today, "dd/MM/yyyy") Then
@@ -268,7 +269,7 @@ Partial Class EMR_OPConsult
                     sbHtml.Append("<tr>")
                     sbHtml.Append("<td style='padding-right:8px;vertical-align:top;border-bottom:1px solid rgb(230, 230, 230);color:gray'>" + i.ToString + ".")
                     sbHtml.Append("</td><td style='vertical-align:top;border-bottom:1px solid rgb(230, 230, 230)'>")
-                    sbHtml.Append(StrConv(drw("GenericName") & IIf(IsDBNull(drw("MedicineItem")), "", " (" & drw("MedicineItem") & ") "), VbStrConv.ProperCase))
+                    sbHtml.Append(System.Web.HttpUtility.HtmlEncode(StrConv(drw("GenericName") & IIf(IsDBNull(drw("MedicineItem")), "", " (" & drw("MedicineItem") & ") "), VbStrConv.ProperCase)))
                     sbHtml.Append("</td></tr>")
                 Next
                 For Each drw As DataRow In dtNonMedicines.Select
@@ -279,7 +280,7 @@ Partial Class EMR_OPConsult
                     sbHtml.Append("<tr>")
                     sbHtml.Append("<td style='padding-right:8px;vertical-align:top;border-bottom:1px solid rgb(230, 230, 230);color:gray'>" + i.ToString + ".")
                     sbHtml.Append("</td><td style='vertical-align:top;border-bottom:1px solid rgb(230, 230, 230)'>")
-                    sbHtml.Append(StrConv(drw("ALGYTYPE") & " (" & drw("OTHERALLERGY") & ") ", VbStrConv.ProperCase))
+                    sbHtml.Append(System.Web.HttpUtility.HtmlEncode(StrConv(drw("ALGYTYPE") & " (" & drw("OTHERALLERGY") & ") ", VbStrConv.ProperCase)))
                     sbHtml.Append("</td></tr>")
                 Next
                 'added for nka,esrd
@@ -291,7 +292,7 @@ Partial Class EMR_OPConsult
                         If dtOverAll.Rows(0)("OTHERALLERGY").ToString.ToUpper = "NKA" Then
                             sbHtml.Append("No Known Allergies")
                         Else
-                            sbHtml.Append(dtOverAll.Rows(0)("OTHERALLERGY"))
+                            sbHtml.Append(System.Web.HttpUtility.HtmlEncode(dtOverAll.Rows(0)("OTHERALLERGY").ToString))
                         End If
                         sbHtml.Append("</td></tr>")
                     End If
@@ -430,6 +431,7 @@ Partial Class EMR_OPConsult
                     Return "Failed to update"
                 End If
             End If
+            Return "Failed to update"
         Catch ex As Exception
             Dim oGenFun As New GenFunction
             oGenFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name &
@@ -532,7 +534,7 @@ Partial Class EMR_OPConsult
                 lblDonor.Visible = False
                 lblTitleDonor.Visible = False
             End If
-        Else
+        ElseIf donorStatus = "Y" Then
             lblDonor.Visible = False
             btnDonor.Visible = True
             btnDonor.Value = "Donor"

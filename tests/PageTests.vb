@@ -33,7 +33,8 @@ Public Class PageTests
 
     <Fact>
     Public Sub Job2_OpenThePageWithMenuPatientPanelAllergiesAndFlags()
-        Dim arrKeys() As String = AddVisit(Date.Today.AddYears(-30).AddMonths(-2).AddDays(-5), "P")
+        Dim dtDob As Date = Date.Today.AddYears(-30).AddMonths(-2).AddDays(-5)
+        Dim arrKeys() As String = AddVisit(dtDob, "P")
         Dim sUser As String = NewKey("U")
         Dim iMenu As Integer = NewId()
         Query("INSERT INTO menugroup VALUES (@p0, 'Orders')", iMenu)
@@ -43,15 +44,15 @@ Public Class PageTests
         Query("INSERT INTO scheme VALUES (@p0, 'City Insurance')", arrKeys(1))
         Query("UPDATE visit SET inscode = @p0, emergency = 'Y', rsltready = 'Y' WHERE visitno = @p0", arrKeys(1))
         Query("INSERT INTO doctorsettings VALUES (@p0, 3)", arrKeys(2))
-        Query("INSERT INTO allergy (pt_no, category, genericname, medicineitem, algytype, otherallergy) VALUES (@p0, 'D', 'PENICILLIN', 'AMOXIL', NULL, NULL), (@p0, 'X', NULL, NULL, 'FOOD', 'PEANUT'), (@p0, '', NULL, NULL, NULL, 'nka')", arrKeys(0))
+        Query("INSERT INTO allergy (pt_no, category, genericname, medicineitem, algytype, otherallergy) VALUES (@p0, 'D', 'PENICILLIN', 'AMOXIL', NULL, NULL), (@p0, 'X', NULL, NULL, 'FOOD', 'PEANUT & NUTS'), (@p0, '', NULL, NULL, NULL, 'nka')", arrKeys(0))
         Dim objSite As SiteClient = SignedIn(arrKeys, sUser)
         Assert.Equal(HttpStatusCode.OK, objSite.Open(arrKeys).StatusCode)
         Dim sVisit As String = "Pt_No=" & arrKeys(0) & "&amp;VisitNo=" & arrKeys(1) & "&amp;DoCode=" & arrKeys(2) & "&amp;VisitDate=" & Date.Today.ToString("dd/MM/yyyy") & "&amp;VisitStatus=P&amp;EntryFrom=CD&amp;OPIP=OP"
         Assert.Contains("data-url='lab.aspx?" & sVisit & "' class='SMenu '>Lab<", objSite.Html)
         Assert.Contains("data-url='http://reports/view?exturl=1&amp;pt=" & arrKeys(0) & "&amp;by=" & sUser & "&amp;" & sVisit & "' class='SMenu ExtUrl'>Report<", objSite.Html)
-        Assert.Equal({"John Smith", "Male  O+/ 30Y 2M 5D", "Contacts : 555-0101", "1 High St, 4000", "Dr. Ann Lee, MBBS", "City Insurance", Date.Today.ToString("dd/MM/yyyy")},
-            {objSite.Shows("lblPatientName"), objSite.Shows("lblPatientAge"), objSite.Shows("lblPatientContact"), objSite.Shows("lblPatientAddress"), objSite.Shows("LblDocName"), objSite.Shows("lblInsurSchemeName"), objSite.Shows("lblVisitDate")})
-        For Each sShown As String In {"id=""imgVVIP""", "id=""btnContagious""", "id=""btnEmergency""", "id=""imgInsStat""", "id=""btnPreConsult""", "id=""trfreevisit""", "Allergies ( 2 Nos. )", "Penicillin (Amoxil)", "Food (Peanut)", "No Known Allergies",
+        Assert.Equal({"John Smith", "Male  O+/ 30Y 2M 5D", "Contacts : 555-0101", "1 High St, 4000", "Dr. Ann Lee, MBBS", "City Insurance", Date.Today.ToString("dd/MM/yyyy"), dtDob.ToString("dd/MM/yyyy")},
+            {objSite.Shows("lblPatientName"), objSite.Shows("lblPatientAge"), objSite.Shows("lblPatientContact"), objSite.Shows("lblPatientAddress"), objSite.Shows("LblDocName"), objSite.Shows("lblInsurSchemeName"), objSite.Shows("lblVisitDate"), objSite.Shows("lblPatientDob")})
+        For Each sShown As String In {"id=""imgVVIP""", "id=""btnContagious""", "id=""btnEmergency""", "id=""imgInsStat""", "id=""btnPreConsult""", "id=""trfreevisit""", "Allergies ( 2 Nos. )", "Penicillin (Amoxil)", "Food (Peanut &amp; Nuts)", "No Known Allergies",
                                       "id=""chkRsltReady"" type=""checkbox"" style=""vertical-align:-3px"" checked=""checked""", "value=""Donor"" title=""Mark as Donor""", "$('img','#DivDialogTitle').click();$('img','#divPinPatientInfo').click();"}
             Assert.Contains(sShown, objSite.Html)
         Next
@@ -166,7 +167,7 @@ Public Class PageTests
         objSite.Open(arrKeys)
         Assert.Contains("id=""ChkfreeVisit"" type=""checkbox"" style=""vertical-align:-3px;"" checked=""checked""", objSite.Html)
         objSite.Send("CareDesk/OPConsult.aspx/SaveRsltReady", New StringContent("{""paramData"":{""Result"":""N"",""FreeVisit"":""N"",""Visitno"":"""",""Docode"":""" & arrKeys(2) & """}}", Text.Encoding.UTF8, "application/json"))
-        Assert.Equal("{""d"":null}", objSite.Html)
+        Assert.Equal("{""d"":""Failed to update""}", objSite.Html)
         Assert.Equal("YY", Query("SELECT rsltready || freevisit FROM visit WHERE visitno = @p0", arrKeys(1)))
     End Sub
 
