@@ -309,14 +309,11 @@ Namespace ASP
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
             ' The label comes first, then two images that both float right. The first floated
             ' image, imgInsStat, ends up rightmost, and imgSchStat sits to its left.
-            Dim schemeName As HtmlGenericControl = BuildControllblInsurSchemeName()
-            parser.AddParsedSubObject(schemeName)
+            parser.AddParsedSubObject(BuildControllblInsurSchemeName())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
-            Dim insuredImage As HtmlImage = BuildControlimgInsStat()
-            parser.AddParsedSubObject(insuredImage)
+            parser.AddParsedSubObject(BuildControlimgInsStat())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
-            Dim schemeImage As HtmlImage = BuildControlimgSchStat()
-            parser.AddParsedSubObject(schemeImage)
+            parser.AddParsedSubObject(BuildControlimgSchStat())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                     "))
             Return control
         End Function
@@ -365,11 +362,9 @@ Namespace ASP
             CType(control, IAttributeAccessor).SetAttribute("style", "width: 100%;")
             Dim parser As IParserAccessor = control
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        <img src=""../img/DocComments.png"" style=""position: fixed; margin-top: 15px; margin-left: 3px;"" />" & vbCrLf & "                        "))
-            Dim remarks As HtmlTextArea = BuildControltxtRemarks()
-            parser.AddParsedSubObject(remarks)
+            parser.AddParsedSubObject(BuildControltxtRemarks())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        "))
-            Dim saveButton As HtmlInputButton = BuildControlbtnSaveRemarks()
-            parser.AddParsedSubObject(saveButton)
+            parser.AddParsedSubObject(BuildControlbtnSaveRemarks())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
             Return control
         End Function
@@ -471,8 +466,7 @@ Namespace ASP
             CType(cell, IAttributeAccessor).SetAttribute("style", "width: 10%;")
             Dim parser As IParserAccessor = cell
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                                   "))
-            Dim freeVisit As HtmlInputCheckBox = BuildControlChkfreeVisit()
-            parser.AddParsedSubObject(freeVisit)
+            parser.AddParsedSubObject(BuildControlChkfreeVisit())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                                "))
             Return cell
         End Function
@@ -488,10 +482,8 @@ Namespace ASP
         End Function
 
         Private Sub BuildFreeVisitCells(cells As HtmlTableCellCollection)
-            Dim checkCell As HtmlTableCell = BuildFreeVisitCheckCell()
-            cells.Add(checkCell)
-            Dim labelCell As HtmlTableCell = BuildFreeVisitLabelCell()
-            cells.Add(labelCell)
+            cells.Add(BuildFreeVisitCheckCell())
+            cells.Add(BuildFreeVisitLabelCell())
         End Sub
 
         ''' <summary>
@@ -527,96 +519,69 @@ Namespace ASP
         Private Sub BuildAllergyPanelContent(container As Control)
             Dim parser As IParserAccessor = container
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim photo As HtmlImage = BuildControlimgPhoto()
-            parser.AddParsedSubObject(photo)
+            parser.AddParsedSubObject(BuildControlimgPhoto())
             ' The resource-based literals in this template continue the same blob that RenderPage
             ' uses. 0+576=576, 576+257=833 and 833+588=1421 lead into the form segments at 1421
             ' and 1813. The last form segment ends at 3149+282=3431, which is where RenderPage
             ' starts.
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(0, 576, True))
-            Dim contagious As HtmlImage = BuildControlbtnContagious()
-            parser.AddParsedSubObject(contagious)
+            parser.AddParsedSubObject(BuildControlbtnContagious())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
-            Dim vulnerable As HtmlImage = BuildControlbtnVulnerble()
-            parser.AddParsedSubObject(vulnerable)
+            parser.AddParsedSubObject(BuildControlbtnVulnerble())
             parser.AddParsedSubObject(New LiteralControl("                                                        " & vbCrLf & "                            "))
-            Dim emergency As HtmlImage = BuildControlbtnEmergency()
-            parser.AddParsedSubObject(emergency)
+            parser.AddParsedSubObject(BuildControlbtnEmergency())
             parser.AddParsedSubObject(New LiteralControl("                            " & vbCrLf & "                            "))
-            Dim vip As HtmlImage = BuildControlimgVIP()
-            parser.AddParsedSubObject(vip)
+            parser.AddParsedSubObject(BuildControlimgVIP())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
-            Dim vvip As HtmlImage = BuildControlimgVVIP()
-            parser.AddParsedSubObject(vvip)
+            parser.AddParsedSubObject(BuildControlimgVVIP())
             ' This literal and the one after the donor label close elements that earlier literals
             ' opened. If the controls between them are reordered, the rendered element nesting
             ' shifts.
             parser.AddParsedSubObject(New LiteralControl("                          " & vbCrLf & "                        </div>" & vbCrLf & "                         "))
-            Dim donor As HtmlGenericControl = BuildControllblDonor()
-            parser.AddParsedSubObject(donor)
+            parser.AddParsedSubObject(BuildControllblDonor())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    </div>" & vbCrLf & "                    " & vbCrLf & "                    <!--Patient #<br>-->" & vbCrLf & "                    "))
-            Dim patientId As HtmlGenericControl = BuildControllblPatientId()
-            parser.AddParsedSubObject(patientId)
+            parser.AddParsedSubObject(BuildControllblPatientId())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <div id=""DivPatDisesList"" class=""LGShadow LGBorder"" style=""position:absolute;width: 500px; display: none;z-index:150"">" & vbCrLf & "                    </div>" & vbCrLf & "                    <!-- Name <br>-->" & vbCrLf & "                    "))
-            Dim patientName As HtmlGenericControl = BuildControllblPatientName()
-            parser.AddParsedSubObject(patientName)
+            parser.AddParsedSubObject(BuildControllblPatientName())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <!--Gender/ Age <br>-->" & vbCrLf & "                    "))
-            Dim patientAge As HtmlGenericControl = BuildControllblPatientAge()
-            parser.AddParsedSubObject(patientAge)
+            parser.AddParsedSubObject(BuildControllblPatientAge())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <!--DOB<br>-->" & vbCrLf & "                    " & vbCrLf & "                    "))
-            Dim patientDob As HtmlGenericControl = BuildControllblPatientDob()
-            parser.AddParsedSubObject(patientDob)
+            parser.AddParsedSubObject(BuildControllblPatientDob())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim patientContact As HtmlGenericControl = BuildControllblPatientContact()
-            parser.AddParsedSubObject(patientContact)
+            parser.AddParsedSubObject(BuildControllblPatientContact())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim patientInsurance As HtmlGenericControl = BuildControllblpatientInsurance()
-            parser.AddParsedSubObject(patientInsurance)
+            parser.AddParsedSubObject(BuildControllblpatientInsurance())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <div class=""PSub"" id=""lblpatientInsuranceInfo"">" & vbCrLf & "                    </div>" & vbCrLf & vbCrLf & "                    "))
-            Dim patientAddress As HtmlGenericControl = BuildControllblPatientAddress()
-            parser.AddParsedSubObject(patientAddress)
+            parser.AddParsedSubObject(BuildControllblPatientAddress())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim patientOccupation As HtmlGenericControl = BuildControllblPatientOccupation()
-            parser.AddParsedSubObject(patientOccupation)
+            parser.AddParsedSubObject(BuildControllblPatientOccupation())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim doctorName As HtmlGenericControl = BuildControlLblDocName()
-            parser.AddParsedSubObject(doctorName)
+            parser.AddParsedSubObject(BuildControlLblDocName())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim insuranceScheme As HtmlGenericControl = BuildControllblInsuranceSchemeStat()
-            parser.AddParsedSubObject(insuranceScheme)
+            parser.AddParsedSubObject(BuildControllblInsuranceSchemeStat())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <div id=""divVisitInfo"" title=""Visit Date"" style="";font-weight: bold; color: white;"">                        " & vbCrLf & "                        "))
-            Dim visitDate As HtmlGenericControl = BuildControllblVisitDate()
-            parser.AddParsedSubObject(visitDate)
+            parser.AddParsedSubObject(BuildControllblVisitDate())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    </div>                    " & vbCrLf & "                    "))
-            Dim remarks As HtmlGenericControl = BuildControlDivRemarks()
-            parser.AddParsedSubObject(remarks)
+            parser.AddParsedSubObject(BuildControlDivRemarks())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim refreshAllergy As HtmlInputButton = BuildControlbtnRefreshAllergy()
-            parser.AddParsedSubObject(refreshAllergy)
+            parser.AddParsedSubObject(BuildControlbtnRefreshAllergy())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-            Dim refreshPatientInfo As HtmlInputButton = BuildControlbtnRefreshPatientInfo()
-            parser.AddParsedSubObject(refreshPatientInfo)
+            parser.AddParsedSubObject(BuildControlbtnRefreshPatientInfo())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    <div style=""padding-top: 2px;padding-bottom: 4px;"">" & vbCrLf & "                        "))
-            Dim patientRecord As HtmlInputButton = BuildControlBtnPatRecord()
-            parser.AddParsedSubObject(patientRecord)
+            parser.AddParsedSubObject(BuildControlBtnPatRecord())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                            "))
-            Dim preConsult As HtmlInputButton = BuildControlbtnPreConsult()
-            parser.AddParsedSubObject(preConsult)
+            parser.AddParsedSubObject(BuildControlbtnPreConsult())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                          "))
-            Dim markDonor As HtmlInputButton = BuildControlbtnDonor()
-            parser.AddParsedSubObject(markDonor)
+            parser.AddParsedSubObject(BuildControlbtnDonor())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(576, 257, True))
-            Dim resultReady As HtmlInputCheckBox = BuildControlchkRsltReady()
-            parser.AddParsedSubObject(resultReady)
+            parser.AddParsedSubObject(BuildControlchkRsltReady())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(833, 588, True))
-            Dim freeVisitRow As HtmlTableRow = BuildControltrfreevisit()
-            parser.AddParsedSubObject(freeVisitRow)
+            parser.AddParsedSubObject(BuildControltrfreevisit())
             ' The closing table tag pairs with markup in the resource segment written before the
             ' result-ready checkbox. The follow-up row has to stay between the two so that it ends
             ' up inside the table.
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        </table>" & vbCrLf & "                    </div>" & vbCrLf & "                    "))
-            Dim allergy As HtmlGenericControl = BuildControlDivAlergy()
-            parser.AddParsedSubObject(allergy)
+            parser.AddParsedSubObject(BuildControlDivAlergy())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                "))
         End Sub
 
@@ -695,34 +660,25 @@ Namespace ASP
             form.ID = "OpConsult"
             Dim parser As IParserAccessor = form
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    "))
-            Dim scriptManager As ScriptManager = BuildControlScriptManager1()
-            parser.AddParsedSubObject(scriptManager)
+            parser.AddParsedSubObject(BuildControlScriptManager1())
             ' The offsets continue from the allergy panel template, which ends at 1421:
             ' 1421+392=1813 and 1813+1336=3149.
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(1421, 392, True))
-            Dim menu As HtmlGenericControl = BuildControlmenuContainer()
-            parser.AddParsedSubObject(menu)
+            parser.AddParsedSubObject(BuildControlmenuContainer())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(1813, 1336, True))
-            Dim progress As UpdateProgress = BuildControlupdateProgress1()
-            parser.AddParsedSubObject(progress)
+            parser.AddParsedSubObject(BuildControlupdateProgress1())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        <div id=""DivPatientInfo"" style=""margin-top: 32px;"">" & vbCrLf & "            "))
-            Dim allergyPanel As UpdatePanel = BuildControlUpdPanelAllergy()
-            parser.AddParsedSubObject(allergyPanel)
+            parser.AddParsedSubObject(BuildControlUpdPanelAllergy())
             parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(3149, 282, True))
-            Dim titleDonor As HtmlGenericControl = BuildControllblTitleDonor()
-            parser.AddParsedSubObject(titleDonor)
+            parser.AddParsedSubObject(BuildControllblTitleDonor())
             parser.AddParsedSubObject(New LiteralControl("   &nbsp;" & vbCrLf & "        "))
-            Dim idLabel As HtmlGenericControl = BuildControllblid()
-            parser.AddParsedSubObject(idLabel)
+            parser.AddParsedSubObject(BuildControllblid())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        &nbsp;" & vbCrLf & "        "))
-            Dim nameLabel As HtmlGenericControl = BuildControllblname()
-            parser.AddParsedSubObject(nameLabel)
+            parser.AddParsedSubObject(BuildControllblname())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        &nbsp;" & vbCrLf & "        "))
-            Dim dobLabel As HtmlGenericControl = BuildControllbldob()
-            parser.AddParsedSubObject(dobLabel)
+            parser.AddParsedSubObject(BuildControllbldob())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        &nbsp;" & vbCrLf & "        "))
-            Dim ageLabel As HtmlGenericControl = BuildControllblAge()
-            parser.AddParsedSubObject(ageLabel)
+            parser.AddParsedSubObject(BuildControllblAge())
             ' This literal closes the header block that the resource segment at 3149 begins.
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    </div>      " & vbCrLf & "    "))
             Return form
@@ -732,9 +688,8 @@ Namespace ASP
             ' Culture is set before any control is created, so controls built below see the
             ' request culture.
             InitializeCulture()
-            Dim form As HtmlForm = BuildControlOpConsult()
             Dim parser As IParserAccessor = container
-            parser.AddParsedSubObject(form)
+            parser.AddParsedSubObject(BuildControlOpConsult())
             ' This delegate replaces the page's default rendering. Only what RenderPage writes
             ' reaches the response, so a control added to the page outside the form is never
             ' rendered unless RenderPage renders it too.
