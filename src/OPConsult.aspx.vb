@@ -332,7 +332,6 @@ Partial Class EMR_OPConsult
             Else
                 btnPreConsult.Visible = False
             End If
-            Dim sDocId As String = Request("DoCode")
             LoadDonordetails()
         End If
     End Sub
@@ -408,12 +407,7 @@ Partial Class EMR_OPConsult
         Dim rsltReady As String = ""
         Dim visitno As String = ""
         Dim docode As String = ""
-        Dim freevisit As String
-
-        rsltReady = ""
-        visitno = ""
-        docode = ""
-        freevisit = ""
+        Dim freevisit As String = ""
 
         Try
             rsltReady = paramData("Result").ToString.Trim
@@ -469,7 +463,7 @@ Partial Class EMR_OPConsult
                 trfreevisit.Visible = False
             Else
                 dtVstatus = objBll.GetVisitStatus(Request("VisitNo").ToString.Trim, Request("DoCode").ToString.Trim)
-                If (dtVstatus).Rows.Count > 0 Then
+                If dtVstatus.Rows.Count > 0 Then
                     visitstatus = dtVstatus.Rows(0)("vsc_status")
                 End If
                 If (visitstatus = "V" OrElse visitstatus = "P" OrElse visitstatus = "B") Then
